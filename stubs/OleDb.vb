@@ -40,9 +40,9 @@ Public Class OleDbCommand
         Command = New SQLiteCommand(commandText, conn.Connection)
     End Sub
 
-    Public ReadOnly Property Parameters As SQLiteParameterCollection
+    Public ReadOnly Property Parameters As OleDbParameterCollection
         Get
-            Return Command.Parameters
+            Return New OleDbParameterCollection(Command.Parameters)
         End Get
     End Property
 
@@ -56,6 +56,24 @@ Public Class OleDbCommand
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Command.Dispose()
+    End Sub
+
+End Class
+
+''' <summary>
+''' OLE DB binds "?" by position and ignores the names, so only the values are handed on: SQLite
+''' would keep one parameter of each name.
+''' </summary>
+Public Class OleDbParameterCollection
+
+    Private ReadOnly Parameters As SQLiteParameterCollection
+
+    Friend Sub New(ByVal parameters As SQLiteParameterCollection)
+        Me.Parameters = parameters
+    End Sub
+
+    Public Sub AddWithValue(ByVal parameterName As String, ByVal value As Object)
+        Parameters.AddWithValue(Nothing, value)
     End Sub
 
 End Class
