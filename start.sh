@@ -41,5 +41,6 @@ fastcgi-mono-server4 /applications=/:"$SITE_DIR" /socket=tcp:127.0.0.1:$((port +
 mono_pid=$!
 nginx -e "$run/error.log" -p "$run" -c "$run/nginx.conf" &
 nginx_pid=$!
-trap 'kill $mono_pid $nginx_pid; rm -rf "$run"' EXIT INT TERM
+trap 'kill $mono_pid $nginx_pid; rm -rf "$run"' EXIT
+trap 'exit 0' INT TERM
 wait
