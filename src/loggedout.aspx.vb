@@ -95,9 +95,10 @@ Partial Public Class loggedout
                 Dim UserWithTimeStampList As List(Of String) = DirectCast(HttpContext.Current.Application("LastActiveSessionTime"), List(Of String))
                 If UserWithTimeStampList IsNot Nothing Then
                     Application.Lock()
-                    ' Entries are matched by substring, not equality, so every entry whose text
-                    ' contains the UserID is removed.
-                    UserWithTimeStampList.RemoveAll(Function(x) x.Contains(Session("UserID")))
+                    ' Each entry starts with its UserID, so only entries whose UserID is followed by
+                    ' the end or a separator are removed, not other users' entries that contain it.
+                    Dim strUserID As String = Session("UserID")
+                    UserWithTimeStampList.RemoveAll(Function(x) x.StartsWith(strUserID, StringComparison.Ordinal) AndAlso (x.Length = strUserID.Length OrElse Not Char.IsLetterOrDigit(x, strUserID.Length)))
                     Application.UnLock()
                 End If
 
@@ -423,12 +424,15 @@ Partial Public Class loggedout
             cmd.Parameters.AddWithValue("PasswordID", PasswordID)
             cmd.Parameters.AddWithValue("Platform", 0)
 
-            conn.Open()
-            intResults = cmd.ExecuteNonQuery()
-            conn.Close()
+            Try
+                conn.Open()
+                intResults = cmd.ExecuteNonQuery()
+            Finally
+                conn.Close()
 
-            cmd.Dispose()
-            conn.Dispose()
+                cmd.Dispose()
+                conn.Dispose()
+            End Try
 
         Else
 
@@ -466,12 +470,15 @@ Partial Public Class loggedout
             cmd.Parameters.AddWithValue("PasswordID", PasswordID)
             cmd.Parameters.AddWithValue("Platform", 0)
 
-            conn.Open()
-            cmd.ExecuteScalar()
-            conn.Close()
+            Try
+                conn.Open()
+                cmd.ExecuteScalar()
+            Finally
+                conn.Close()
 
-            cmd.Dispose()
-            conn.Dispose()
+                cmd.Dispose()
+                conn.Dispose()
+            End Try
 
         End If
 

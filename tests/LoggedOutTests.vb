@@ -69,7 +69,7 @@ Public Class LoggedOutTests
     <Fact>
     Public Sub SignOutRemovesTheUserFromTheApplicationAuditsAbandonsTheSessionAndExpiresItsCookies()
         Dim site As Site = Sites("false")
-        Dim cookie As String = site.SignIn("UserID=jsmith&FirstName=John&Surname=Smith&ActiveUsers=jsmith,adoe&LastActiveSessionTime=jsmith|10:00,adoe|10:05,xjsmithx|10:07")
+        Dim cookie As String = site.SignIn("UserID=jsmith&FirstName=John&Surname=Smith&ActiveUsers=jsmith,adoe&LastActiveSessionTime=jsmith|10:00,adoe|10:05,jsmith2|10:07")
         Dim request As New HttpRequestMessage(HttpMethod.Get, "/loggedout.aspx")
         request.Headers.Add("Cookie", cookie & "; AuthToken=token")
         request.Headers.Add("X-Forwarded-For", "198.51.100.7, 10.1.1.1")
@@ -77,7 +77,7 @@ Public Class LoggedOutTests
 
         Assert.Equal(HttpStatusCode.OK, response.StatusCode)
         Assert.Equal({"ASP.NET_SessionId", "AuthToken"}, ExpiredCookies(response).OrderBy(Function(name) name))
-        Assert.Equal("UserID=;ActiveUsers=adoe;LastActiveSessionTime=adoe|10:05", Site.Body(site.GetPage("/session.axd", cookie)))
+        Assert.Equal("UserID=;ActiveUsers=adoe;LastActiveSessionTime=adoe|10:05,jsmith2|10:07", Site.Body(site.GetPage("/session.axd", cookie)))
         Dim rows As List(Of Object()) = Audits(site, "Database.db")
         Assert.Single(rows)
         Assert.Equal({"Logged Off Manually", "jsmith", "John", "Smith", "198.51.100.7", DBNull.Value, DBNull.Value}, rows(0))
