@@ -48,8 +48,7 @@ Partial Public Class loggedout
                 DialogTitleLabel.Text = HttpUtility.HtmlEncode(Session("DialogTitle"))
             End If
 
-            Dim dt As New DataTable
-            dt = SystemSetting.QueryCustomDialogOptions()
+            Dim dt As DataTable = SystemSetting.QueryCustomDialogOptions()
             ' If there are several rows, the last one wins; if there are none, the labels and logo
             ' keep their markup values.
             For Each dr As DataRow In dt.Rows
@@ -87,7 +86,7 @@ Partial Public Class loggedout
                     ' The list is shared by every request in the application, so changes are made
                     ' under the application lock.
                     Application.Lock()
-                    DirectCast(Application("ActiveUsers"), List(Of String)).Remove(Session("UserID"))
+                    UserList.Remove(Session("UserID"))
                     Application.UnLock()
                 End If
 
@@ -324,7 +323,7 @@ Partial Public Class loggedout
 
                     ' When any policy rows exist, a matching policy overrides the account's own
                     ' option. Otherwise the last user row's value is used.
-                    If AccountPolicies.Rows.Count <> "0" Then
+                    If AccountPolicies.Rows.Count <> 0 Then
                         For Each UserRow In dtUsers.Rows
                             For Each AccountPolicyRow as DataRow In AccountPolicies.Rows
                                 If UserRow("UserID") = AccountPolicyRow("UserID") Then
@@ -358,7 +357,7 @@ Partial Public Class loggedout
         Dim PopupString As String = "LogBackIn();"
         ' LogBackIn must exist in the page's client script. The key "myJavaScript" registers it
         ' only once per page type.
-        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "myJavaScript", PopupString.ToString(), True)
+        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "myJavaScript", PopupString, True)
     End Sub
 
 
@@ -370,8 +369,6 @@ Partial Public Class loggedout
 
         Dim strSQL As String = ""
         Dim strHASetting As String = ""
-        Dim intResults As Integer = 0
-        Dim intPlatform As Integer = 0
 
         Dim PasswordListID As Object = Nothing
         Dim PasswordID As Object = Nothing
@@ -426,7 +423,7 @@ Partial Public Class loggedout
 
             Try
                 conn.Open()
-                intResults = cmd.ExecuteNonQuery()
+                cmd.ExecuteNonQuery()
             Finally
                 conn.Close()
 
