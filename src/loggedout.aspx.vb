@@ -162,7 +162,7 @@ Partial Public Class loggedout
     ''' </summary>
     Public Shared Function DetermineSAMLLogoutURL(ByVal UserID As String) As String
 
-        Dim str As String = ""
+        Dim strSQL As String = ""
         Dim strSAMLLogoutURL As String = ""
         Dim blnIsPassiveNode As Boolean = False
 
@@ -188,9 +188,9 @@ Partial Public Class loggedout
 
                 conn.Open()
 
-                str = "SELECT AuthenticationOption, BuildNo, SAMLLogoutURL, HASAMLLogoutURL FROM [SystemSettings] "
-                Dim Command as OleDbCommand = New OleDbCommand(str, conn)
-                Dim Reader as OleDbDataReader = Command.ExecuteReader()
+                strSQL = "SELECT AuthenticationOption, BuildNo, SAMLLogoutURL, HASAMLLogoutURL FROM [SystemSettings] "
+                Dim Command As OleDbCommand = New OleDbCommand(strSQL, conn)
+                Dim Reader As OleDbDataReader = Command.ExecuteReader()
 
                 If Reader.HasRows Then
                     ' Each row read overwrites the previous values, so with several SystemSettings
@@ -234,11 +234,11 @@ Partial Public Class loggedout
 
                         conn.Open()
 
-                        str = "SELECT UserAccounts.UserID, UserAccounts.FirstName, UserAccounts.Surname, UserAccounts.EmailAddress, UserAccounts.AuthenticationOption, UserAccounts.Enabled "
-                        str = str & "FROM [UserAccounts] "
-                        str = str & "WHERE (UserAccounts.UserID = ?) "
+                        strSQL = "SELECT UserAccounts.UserID, UserAccounts.FirstName, UserAccounts.Surname, UserAccounts.EmailAddress, UserAccounts.AuthenticationOption, UserAccounts.Enabled "
+                        strSQL = strSQL & "FROM [UserAccounts] "
+                        strSQL = strSQL & "WHERE (UserAccounts.UserID = ?) "
 
-                        Dim Command As OleDbCommand = New OleDbCommand(str, conn)
+                        Dim Command As OleDbCommand = New OleDbCommand(strSQL, conn)
                         Command.Parameters.AddWithValue("UserID", UserID)
 
                         Dim Reader As OleDbDataReader = Command.ExecuteReader()
@@ -269,32 +269,32 @@ Partial Public Class loggedout
 
                         conn.Open()
 
-                        str = "SELECT UserAccounts.UserID, UserAccounts.FirstName, UserAccounts.Surname, UserAccountPolicies.AuthenticationOption, UserAccountPolicies.OrderIndex "
-                        str = str & "FROM [UserAccountPolicies] "
-                        str = str & "LEFT OUTER JOIN [UserAccountPoliciesACL] ON UserAccountPoliciesACL.UserAccountPolicyID = UserAccountPolicies.UserAccountPolicyID "
-                        str = str & "INNER JOIN [UserAccounts] ON UserAccounts.UserID = UserAccountPoliciesACL.UserID "
+                        strSQL = "SELECT UserAccounts.UserID, UserAccounts.FirstName, UserAccounts.Surname, UserAccountPolicies.AuthenticationOption, UserAccountPolicies.OrderIndex "
+                        strSQL = strSQL & "FROM [UserAccountPolicies] "
+                        strSQL = strSQL & "LEFT OUTER JOIN [UserAccountPoliciesACL] ON UserAccountPoliciesACL.UserAccountPolicyID = UserAccountPolicies.UserAccountPolicyID "
+                        strSQL = strSQL & "INNER JOIN [UserAccounts] ON UserAccounts.UserID = UserAccountPoliciesACL.UserID "
                         ' Three sources are combined: policies granted to the user directly,
                         ' policies granted through security groups, and policies whose ACL row has
                         ' UserID '0' and SecurityGroupID 0, which apply to every account.
-                        str = str & "WHERE (UserAccountPolicies.Enabled = 1) AND (UserAccountPolicies.AuthenticationOption <> '') AND (UserAccounts.UserID = ?) "
-                        str = str & "UNION ALL "
-                        str = str & "SELECT UserAccounts.UserID, UserAccounts.FirstName, UserAccounts.Surname, UserAccountPolicies.AuthenticationOption, UserAccountPolicies.OrderIndex "
-                        str = str & "FROM [UserAccountPolicies] "
-                        str = str & "LEFT OUTER JOIN [UserAccountPoliciesACL] ON UserAccountPoliciesACL.UserAccountPolicyID = UserAccountPolicies.UserAccountPolicyID "
-                        str = str & "LEFT OUTER JOIN SecurityGroupsMembership ON SecurityGroupsMembership.SecurityGroupID = UserAccountPoliciesACL.SecurityGroupID "
-                        str = str & "INNER JOIN [UserAccounts] ON UserAccounts.UserID = SecurityGroupsMembership.UserID "
-                        str = str & "WHERE (UserAccountPolicies.Enabled = 1) AND (UserAccountPolicies.AuthenticationOption <> '') AND (SecurityGroupsMembership.UserID = ?) "
-                        str = str & "UNION ALL "
-                        str = str & "SELECT UserAccounts.UserID, UserAccounts.FirstName, UserAccounts.Surname, UserAccountPolicies.AuthenticationOption, UserAccountPolicies.OrderIndex "
-                        str = str & "FROM [UserAccounts], [UserAccountPolicies] "
-                        str = str & "INNER JOIN [UserAccountPoliciesACL] ON UserAccountPoliciesACL.UserAccountPolicyID = UserAccountPolicies.UserAccountPolicyID "
-                        str = str & "WHERE (UserAccountPolicies.Enabled = 1) AND (UserAccountPolicies.AuthenticationOption <> '') AND (UserAccountPoliciesACL.UserID = '0') AND (UserAccountPoliciesACL.SecurityGroupID = 0) "
+                        strSQL = strSQL & "WHERE (UserAccountPolicies.Enabled = 1) AND (UserAccountPolicies.AuthenticationOption <> '') AND (UserAccounts.UserID = ?) "
+                        strSQL = strSQL & "UNION ALL "
+                        strSQL = strSQL & "SELECT UserAccounts.UserID, UserAccounts.FirstName, UserAccounts.Surname, UserAccountPolicies.AuthenticationOption, UserAccountPolicies.OrderIndex "
+                        strSQL = strSQL & "FROM [UserAccountPolicies] "
+                        strSQL = strSQL & "LEFT OUTER JOIN [UserAccountPoliciesACL] ON UserAccountPoliciesACL.UserAccountPolicyID = UserAccountPolicies.UserAccountPolicyID "
+                        strSQL = strSQL & "LEFT OUTER JOIN SecurityGroupsMembership ON SecurityGroupsMembership.SecurityGroupID = UserAccountPoliciesACL.SecurityGroupID "
+                        strSQL = strSQL & "INNER JOIN [UserAccounts] ON UserAccounts.UserID = SecurityGroupsMembership.UserID "
+                        strSQL = strSQL & "WHERE (UserAccountPolicies.Enabled = 1) AND (UserAccountPolicies.AuthenticationOption <> '') AND (SecurityGroupsMembership.UserID = ?) "
+                        strSQL = strSQL & "UNION ALL "
+                        strSQL = strSQL & "SELECT UserAccounts.UserID, UserAccounts.FirstName, UserAccounts.Surname, UserAccountPolicies.AuthenticationOption, UserAccountPolicies.OrderIndex "
+                        strSQL = strSQL & "FROM [UserAccounts], [UserAccountPolicies] "
+                        strSQL = strSQL & "INNER JOIN [UserAccountPoliciesACL] ON UserAccountPoliciesACL.UserAccountPolicyID = UserAccountPolicies.UserAccountPolicyID "
+                        strSQL = strSQL & "WHERE (UserAccountPolicies.Enabled = 1) AND (UserAccountPolicies.AuthenticationOption <> '') AND (UserAccountPoliciesACL.UserID = '0') AND (UserAccountPoliciesACL.SecurityGroupID = 0) "
                         ' The results are ordered by OrderIndex, so the matching loop below keeps
                         ' the row with the highest OrderIndex.
-                        str = str & "ORDER BY UserAccountPolicies.OrderIndex"
+                        strSQL = strSQL & "ORDER BY UserAccountPolicies.OrderIndex"
 
 
-                        Dim Command As OleDbCommand = New OleDbCommand(str, conn)
+                        Dim Command As OleDbCommand = New OleDbCommand(strSQL, conn)
                         ' OLE DB binds "?" by position, so the first two SELECTs each need one
                         ' value, in this order. The third SELECT has no placeholder.
                         Command.Parameters.AddWithValue("UserID", UserID)
@@ -325,7 +325,7 @@ Partial Public Class loggedout
                     ' option. Otherwise the last user row's value is used.
                     If AccountPolicies.Rows.Count <> 0 Then
                         For Each UserRow In dtUsers.Rows
-                            For Each AccountPolicyRow as DataRow In AccountPolicies.Rows
+                            For Each AccountPolicyRow As DataRow In AccountPolicies.Rows
                                 If UserRow("UserID") = AccountPolicyRow("UserID") Then
                                     AuthenticationValue = AccountPolicyRow("AuthenticationValue")
                                 End If
