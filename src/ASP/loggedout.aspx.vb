@@ -195,9 +195,8 @@ Namespace ASP
             Dim ctrl As New Telerik.Web.UI.RadCodeBlock()
             RadCodeBlock1 = ctrl
             ctrl.ID = "RadCodeBlock1"
-            Dim scriptBlock As LiteralControl = __BuildControl__control8()
             Dim parser As IParserAccessor = ctrl
-            parser.AddParsedSubObject(scriptBlock)
+            parser.AddParsedSubObject(__BuildControl__control8())
             __PageInspector_SetTraceData(New Object() {ctrl, Nothing, 1346, 209, False})
             Return ctrl
         End Function
@@ -210,9 +209,8 @@ Namespace ASP
             Dim ctrl As New HtmlHead("head")
             Head1 = ctrl
             ctrl.ID = "Head1"
-            Dim iconLink As HtmlLink = __BuildControl__control4()
             Dim parser As IParserAccessor = ctrl
-            parser.AddParsedSubObject(iconLink)
+            parser.AddParsedSubObject(__BuildControl__control4())
             parser.AddParsedSubObject(__BuildControl__control5())
             parser.AddParsedSubObject(__BuildControl__control6())
             parser.AddParsedSubObject(__BuildControllitHead())
@@ -433,9 +431,8 @@ Namespace ASP
             CType(ctrl, IAttributeAccessor).SetAttribute("style", "float: left; padding: 10px 15px 10px 15px;")
             ' Children are added in markup order and render in that order. The opening literal
             ' holds the div that the final literal closes, so they must stay paired.
-            Dim openingMarkup As LiteralControl = __BuildControl__control13()
             Dim parser As IParserAccessor = ctrl
-            parser.AddParsedSubObject(openingMarkup)
+            parser.AddParsedSubObject(__BuildControl__control13())
             parser.AddParsedSubObject(__BuildControlLogo())
             parser.AddParsedSubObject(__BuildControl__control14())
             ' The label renders between the literal "Your" and "Session Has Ended", so any text it
@@ -534,9 +531,8 @@ Namespace ASP
             CType(ctrl, IAttributeAccessor).SetAttribute("style", "float: left; padding: 10px 15px 10px 15px;")
             ' The opening literal starts the paddingContainer2 div, which is closed at the end of
             ' __BuildControl__control22.
-            Dim openingMarkup As LiteralControl = __BuildControl__control20()
             Dim parser As IParserAccessor = ctrl
-            parser.AddParsedSubObject(openingMarkup)
+            parser.AddParsedSubObject(__BuildControl__control20())
             parser.AddParsedSubObject(__BuildControlImg1())
             parser.AddParsedSubObject(__BuildControl__control21())
             ' The same "Your … Session Has Ended" heading splice as BrandingLabel1, repeated for
@@ -591,9 +587,8 @@ Namespace ASP
             ' The render order inside the form is: script manager, the header table that holds
             ' DialogTitleLabel, the two panels, the closing table markup, the hidden logon button,
             ' then the wrapper closing tags.
-            Dim leadingSpace As LiteralControl = __BuildControl__control10()
             Dim parser As IParserAccessor = ctrl
-            parser.AddParsedSubObject(leadingSpace)
+            parser.AddParsedSubObject(__BuildControl__control10())
             ' The script manager comes before the markup that uses client scripts.
             parser.AddParsedSubObject(__BuildControlRadScriptManager1())
             parser.AddParsedSubObject(__BuildControl__control11())
@@ -626,11 +621,10 @@ Namespace ASP
             ' Runs before the tree is built, so culture settings are already in place when
             ' controls are created.
             InitializeCulture()
-            Dim docType As LiteralControl = __BuildControl__control2()
             Dim parser As IParserAccessor = __ctrl
             ' The full DOCTYPE keeps browsers out of quirks mode. The 100% heights and absolute
             ' centering in the head styles are laid out under that mode.
-            parser.AddParsedSubObject(docType)
+            parser.AddParsedSubObject(__BuildControl__control2())
             parser.AddParsedSubObject(__BuildControl__control3())
             parser.AddParsedSubObject(__BuildControlHead1())
             parser.AddParsedSubObject(__BuildControl__control9())
