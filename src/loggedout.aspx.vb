@@ -80,7 +80,7 @@ Partial Public Class loggedout
             ' automatic-logoff branch.
             If HttpContext.Current.Session("UserID") <> "" Then
 
-                ' Add to kick user from Active User's collection, which need to be deleted if we logout, just in case Haphazardly application pool is setup, as this will cause user to not be able to login as it looks like user is already logged in.
+                ' Add to kick user from Active User's collection, which need to be deleted if we logout, just in case the application pool is set up as a web garden, as this will cause user to not be able to login as it looks like user is already logged in.
                 Dim UserList As List(Of String) = DirectCast(HttpContext.Current.Application("ActiveUsers"), List(Of String))
                 If UserList IsNot Nothing Then
                     ' The list is shared by every request in the application, so changes are made
